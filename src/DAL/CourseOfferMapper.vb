@@ -1,4 +1,3 @@
-Imports System.Data.IDataRecord
 
 Namespace DAL
 Public Class CourseOfferMapper

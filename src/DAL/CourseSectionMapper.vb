@@ -1,4 +1,3 @@
-Imports System.Data.IDataRecord
 Imports ITSC.DataAccess.Null
 
 Namespace DAL

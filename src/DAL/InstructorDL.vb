@@ -1,4 +1,3 @@
-Imports System.Data.IDbCommand
 Imports ITSC.DataAccess
 Imports System.Data.SqlClient
 
