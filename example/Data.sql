@@ -1,0 +1,31 @@
+-- A few rows for every table, used by the example and the tests.
+INSERT INTO Courses.course (courseNo, title, description, credits, breadth, level, hasWeb, isActive)
+VALUES (110, 'Introduction to Flight', 'How airplanes fly.', '4', 'A', 'LL', 1, 1),
+       (220, 'Aircraft Structures', 'Loads, stress and strain.', '3', 'B', 'LL', 0, 1),
+       (310, 'Propulsion', 'Jets and rockets.', '4', 'C', 'UL', 0, 0),
+       (575, 'Aero System Design: Rotorcraft', 'A design lab.', '1.5', NULL, 'GR', NULL, 1),
+       (575, 'Aero System Design: Avionics', 'A design lab.', '2', NULL, 'GR', NULL, 1);
+
+INSERT INTO Courses.offered (descr, term, timetable, isActive)
+VALUES ('Autumn', 4, 'A1', 1),
+       ('Winter', 1, 'W1', 1),
+       ('Spring', 2, 'S1', 1),
+       ('Summer', 3, 'Su1', 0);
+
+INSERT INTO Courses.course_offered (courseID, offeredID)
+VALUES (1, 1), (1, 2), (2, 3), (2, 4);
+
+INSERT INTO Courses.schedule (term, courseID)
+VALUES ('25SP', 1), ('24AU', 2);
+
+INSERT INTO Courses.sections (scheduleID, theTime, theDays, place, instructor)
+VALUES (1, '9:30', 'MWF', 'AER 120', 'Ada Lovelace'),
+       (1, '13:30', 'TTh', 'AER 120', 'Ada Lovelace'),
+       (1, '10:30', 'F', 'AER 210', ' '),
+       (1, '15:30', 'W', 'AER 214', 'Orville Wright'),
+       (2, '11:30', 'MW', 'AER 120', 'Orville Wright');
+
+INSERT INTO Courses.syllabus (courseID, instructor, term, filename)
+VALUES (1, 'Ada Lovelace', '24AU', 'aa110-24au.pdf'),
+       (1, 'Ada Lovelace', '25SP', 'aa110-25sp.pdf'),
+       (2, 'Orville Wright', '25SP', 'aa220-25sp.pdf');
