@@ -29,3 +29,18 @@ INSERT INTO Courses.syllabus (courseID, instructor, term, filename)
 VALUES (1, 'Ada Lovelace', '24AU', 'aa110-24au.pdf'),
        (1, 'Ada Lovelace', '25SP', 'aa110-25sp.pdf'),
        (2, 'Orville Wright', '25SP', 'aa220-25sp.pdf');
+
+-- The directory: Ada is faculty, Orville staff, Bessie neither; Chuck is staff but in no
+-- instructor group (9 or 21).
+INSERT INTO Intranet.users (UID, sAMAccountName, displayName, givenName, sn, mail)
+VALUES (101, 'alovelace', 'Ada Lovelace', 'Ada', 'Lovelace', 'alovelace@department.example'),
+       (102, 'owright', 'Orville Wright', 'Orville', 'Wright', 'owright@department.example'),
+       (103, 'bcoleman', 'Bessie Coleman', 'Bessie', 'Coleman', 'bcoleman@department.example'),
+       (104, 'cyeager', 'Chuck Yeager', 'Chuck', 'Yeager', 'cyeager@department.example');
+
+INSERT INTO Intranet.groupMembers (GID, UID)
+VALUES (9, 101), (2, 101), (21, 102), (3, 102), (9, 103), (3, 104);
+
+-- Work assignments: everyone above is assigned to course 1.
+INSERT INTO WIP.courses (courseID, userID)
+VALUES (1, 101), (1, 102), (1, 103), (1, 104);
