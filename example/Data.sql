@@ -13,7 +13,7 @@ VALUES ('Autumn', 4, 'A1', 1),
        ('Summer', 3, 'Su1', 0);
 
 INSERT INTO Courses.course_offered (courseID, offeredID)
-VALUES (1, 1), (1, 2), (2, 3), (2, 4);
+VALUES (1, 1), (1, 2), (2, 3), (2, 4), (4, 3), (5, 1);
 
 INSERT INTO Courses.schedule (term, courseID)
 VALUES ('25SP', 1), ('24AU', 2);
