@@ -85,7 +85,6 @@ Public Class Server
                             Dim headers As Integer = BitConverter.ToInt32(message, 0)
                             WriteMessage(stream, Execute(Encoding.Unicode.GetString(message, headers, message.Length - headers), {}, False))
                         Case &H3 : WriteMessage(stream, ExecuteRpc(message))
-                        Case &H6 : WriteMessage(stream, Build(Sub(w) Done(w, &HFD, &H20, 0, 0)))
                         Case Else : Exit Do
                     End Select
                 Loop
