@@ -156,14 +156,13 @@ Public Class Course
     End Function
 
     ''' <summary>
-    ''' Keeps the first totalCharacters - 1 characters and appends "...", so the result is
-    ''' totalCharacters + 2 long. For example, a 30-character title with totalCharacters = 10 gives
-    ''' 9 characters plus "...", which is 12 in total. When the title is longer, totalCharacters
-    ''' must be at least 1, or Substring throws.
+    ''' Keeps the first totalCharacters - 3 characters and appends "...", so the result is
+    ''' totalCharacters long. For example, a 30-character title with totalCharacters = 10 gives
+    ''' 7 characters plus "...". Below 3, only as many dots as fit are kept.
     ''' </summary>
     Public Function TitleAbbreviated(totalCharacters As Short) As String
         If (Me.Title().Length > totalCharacters) Then
-            Return Me.Title.Substring(0, totalCharacters - 1) & "..."
+            Return (Me.Title.Substring(0, Math.Max(totalCharacters - 3, 0)) & "...").Substring(0, totalCharacters)
         Else
             Return Me.Title
         End If

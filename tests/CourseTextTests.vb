@@ -33,7 +33,8 @@ Public Class CourseTextTests
     <Fact>
     Public Sub TitleIsAbbreviatedOnlyWhenLonger()
         Dim c As Course = FlightMechanics()
-        Assert.Equal("Fligh...", c.TitleAbbreviated(6))
+        Assert.Equal("Fli...", c.TitleAbbreviated(6))
+        Assert.Equal("", c.TitleAbbreviated(0))
         Assert.Equal("Flight Mechanics", c.TitleAbbreviated(16))
     End Sub
 
