@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 1 to 4: saving, finding and listing courses, and special topics.
+''' Saving, finding and listing courses, and special topics.
 ''' </summary>
 <Collection("database")>
 Public Class CourseTests

@@ -1,7 +1,7 @@
 Imports UW.Instruction
 
 ''' <summary>
-''' Job 5: the course listing text, for a course made here (no database).
+''' The course listing text, for a course made here (no database).
 ''' </summary>
 Public Class CourseTextTests
     Private Shared Function FlightMechanics() As Course

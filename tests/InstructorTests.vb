@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 9, and job 5 with instructors: the directory and the work-assignment system.
+''' Instructors from the directory and the work-assignment system, and the listing text with them.
 ''' </summary>
 <Collection("database")>
 Public Class InstructorTests

@@ -1,7 +1,7 @@
 Imports UW.Instruction
 
 ''' <summary>
-''' Jobs 6 to 8: offerings, schedules and sections.
+''' Offerings, schedules and sections.
 ''' </summary>
 <Collection("database")>
 Public Class ScheduleTests

@@ -1,7 +1,7 @@
 Imports System.Configuration
 
 ''' <summary>
-''' Job 11: the connection strings come from the program's config.
+''' The connection strings come from the program's config.
 ''' </summary>
 <Collection("database")>
 Public Class SettingsTests

@@ -1,7 +1,7 @@
 Imports UW.Instruction
 
 ''' <summary>
-''' Job 10: syllabi.
+''' Syllabi.
 ''' </summary>
 <Collection("database")>
 Public Class SyllabusTests
