@@ -26,7 +26,7 @@ Public Class SyllabusDL
 
     sql.Parameters.Add(New SqlParameter("@courseID", SqlDbType.Int)).Value = courseID
 
-    Return CType(Me.FindBySQL(sql, New SyllabusMapper, New SyllabusCollection), SyllabusCollection)
+    Return Me.FindBySQL(sql, New SyllabusMapper, New SyllabusCollection)
   End Function
 
   Public Function GetSyllabiByTerm(term As Term) As SyllabusCollection
@@ -37,7 +37,7 @@ Public Class SyllabusDL
     ' parameter size.
     sql.Parameters.Add(New SqlParameter("@term", SqlDbType.Char, 4)).Value = term.Term
 
-    Return CType(Me.FindBySQL(sql, New SyllabusMapper, New SyllabusCollection), SyllabusCollection)
+    Return Me.FindBySQL(sql, New SyllabusMapper, New SyllabusCollection)
   End Function
 
   Friend Function TermsWithSyllabi() As TermCollection
