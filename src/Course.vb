@@ -281,14 +281,12 @@ Public Class Course
     ''' <returns>The results of the database operation, which is a Course (if it was an update) or the id of the added course.</returns>
     ''' <remarks></remarks>
     Public Shared Function Save(course As Course) As Course
-        Dim result As Course = Nothing
         ' -1 is the only marker for a new course. Any other ID, including 0, is sent to Update.
         If course.CourseID = -1 Then
-            result = GetDAL().Add(course)
+            Return GetDAL().Add(course)
         Else
-            result = GetDAL().Update(course)
+            Return GetDAL().Update(course)
         End If
-        Return result
     End Function
 
     ''' <summary>
@@ -362,8 +360,7 @@ Public Class Course
         If Course.IsSpecialTopics(courseNumber) = False Then
             Throw New Exception("Special Topics courses end in a ""75""")
         End If
-        Dim result As CourseCollection = Course.GetDAL().GetSpecialTopicCourse(courseNumber)
-        Return result
+        Return Course.GetDAL().GetSpecialTopicCourse(courseNumber)
     End Function
 
     Private Shared Function GetDAL() As CourseDL
