@@ -44,10 +44,6 @@ Public Class CourseMapper
             .Instructors = New Lazy(Of InstructorCollection)(Function() Instructor.InstructorByCourse(crs))
             .Syllabi = New Lazy(Of SyllabusCollection)(Function() Syllabus.GetSyllabiByCourse(crs))
 
-            If Not DBNull.Value.Equals(record("courseMaterials")) Then
-                .CourseMaterialsLink = New Uri(record("courseMaterials"))
-            End If
-
             .DateCreated = record("tmAdd")
             .DateModified = record("tmUpdate")
 
