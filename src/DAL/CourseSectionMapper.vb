@@ -6,8 +6,8 @@ Public Class CourseSectionMapper
 
 #Region " Methods "
     Public Overrides Function Map(ByVal record As IDataRecord) As CourseSection
-        Dim crs As New CourseSection
-        With crs
+        Dim section As New CourseSection
+        With section
             .SectionID = record("sectionsID")
             ' The schedule loads lazily from a captured id. A schedule's mapper already loads its
             ' sections eagerly, so loading back eagerly would recurse.
@@ -19,7 +19,7 @@ Public Class CourseSectionMapper
             .Instructor = Empty(record("instructor"))
 
         End With
-        Return crs
+        Return section
     End Function
 #End Region
 

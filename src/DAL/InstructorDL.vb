@@ -38,13 +38,13 @@ Public Class InstructorDL
         If arGroupID.Count > 0 Then
 
             Dim sqlCriteria As String = ""
-            For Each withinGroupID As Int32 In arGroupID
+            For Each groupID As Int32 In arGroupID
                 If sqlCriteria <> "" Then
                     sqlCriteria &= " OR "
                 End If
                 ' Group ids are written into the SQL text rather than bound. For example, {3, 7}
                 ' gives "GID=3 OR GID=7".
-                sqlCriteria &= "GID=" & withinGroupID
+                sqlCriteria &= "GID=" & groupID
             Next
 
             Dim sqlCmd As New SqlCommand
