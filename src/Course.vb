@@ -278,7 +278,7 @@ Public Class Course
     ''' Save a course; if it's new, add it; if it has an ID previously, update it.
     ''' </summary>
     ''' <param name="course">The Course object to add or update</param>
-    ''' <returns>The results of the database operation, which is a Course (if it was an update) or the id of the added course.</returns>
+    ''' <returns>The course as saved, reloaded from the database (a new course with its new id).</returns>
     ''' <remarks></remarks>
     Public Shared Function Save(course As Course) As Course
         ' -1 is the only marker for a new course. Any other ID, including 0, is sent to Update.
